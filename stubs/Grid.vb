@@ -15,6 +15,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Private Const Indent As Integer = 16
         Private Const RowLead As Integer = 18
+        Private Const PointsPerUnit As Single = 0.72F
         Private m_DisplayLayout As UltraGridLayout
         Private m_DataSource As Object
         Private m_Rows As RowsCollection
@@ -154,7 +155,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim widths As New Dictionary(Of String, Integer)
             Dim fit As Action(Of String, String, Integer) =
                 Sub(key, text, extra)
-                    Dim width As Integer = TextRenderer.MeasureText(text, Font).Width + 8 + extra
+                    Dim width As Integer = TextRenderer.MeasureText(text, Font).Width + 14 + extra
                     If Not widths.ContainsKey(key) OrElse widths(key) < width Then widths(key) = width
                 End Sub
             For Each column As UltraGridColumn In m_DisplayLayout.Bands(0).Columns
@@ -213,11 +214,11 @@ Namespace Infragistics.Win.UltraWinGrid
             MyBase.OnPaint(e)
             e.Graphics.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y)
             For index As Integer = 0 To m_Lines.Count - 1
-                DrawLine(e.Graphics, m_Lines(index), index * RowHeight)
+                DrawLine(e.Graphics, Font, m_Lines(index), index * RowHeight)
             Next
         End Sub
 
-        Private Sub DrawLine(ByVal g As Graphics, ByVal line As GridLine, ByVal top As Integer)
+        Private Sub DrawLine(ByVal g As Graphics, ByVal font As Font, ByVal line As GridLine, ByVal top As Integer)
             Dim override As UltraGridOverride = m_DisplayLayout.Override
             Dim rowLeft As Integer = line.Band.Depth * Indent
             If line.Row Is Nothing AndAlso line.Footer Is Nothing Then
@@ -226,7 +227,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 For Each bound In ColumnBounds(line.Band)
                     Dim rect As New Rectangle(bound.Left, top, bound.Width, RowHeight)
                     ControlPaint.DrawButton(g, rect, ButtonState.Normal)
-                    DrawText(g, bound.Column.Header.Caption, Font, SystemColors.ControlText, rect, override.HeaderAppearance.TextHAlign)
+                    DrawText(g, bound.Column.Header.Caption, font, SystemColors.ControlText, rect, override.HeaderAppearance.TextHAlign)
                 Next
             ElseIf line.Footer IsNot Nothing Then
                 For Each bound In ColumnBounds(line.Band)
@@ -234,7 +235,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim cell As FooterCell = line.Footer.FirstOrDefault(Function(footerCell) footerCell.Column Is bound.Column)
                     FillCell(g, rect, FirstColor(If(cell Is Nothing, Color.Empty, cell.BackColor), SystemColors.Control), SystemColors.ControlDark)
                     If cell IsNot Nothing Then
-                        DrawText(g, cell.Text, Font, FirstColor(cell.ForeColor, SystemColors.ControlText), rect, If(cell.TextHAlign = HAlign.Default, override.SummaryValueAppearance.TextHAlign, cell.TextHAlign))
+                        DrawText(g, cell.Text, font, FirstColor(cell.ForeColor, SystemColors.ControlText), rect, If(cell.TextHAlign = HAlign.Default, override.SummaryValueAppearance.TextHAlign, cell.TextHAlign))
                     End If
                 Next
             Else
@@ -250,7 +251,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim rect As New Rectangle(bound.Left, top, bound.Width, RowHeight)
                     FillCell(g, rect, CellColor(cell, Function(appearance) appearance.BackColor, SystemColors.Highlight, SystemColors.Window),
                              FirstColor(cell.Appearance.BorderColor, override.CellAppearance.BorderColor, SystemColors.ControlDark))
-                    DrawText(g, cell.Text, Font, CellColor(cell, Function(appearance) appearance.ForeColor, SystemColors.HighlightText, SystemColors.ControlText), rect,
+                    DrawText(g, cell.Text, font, CellColor(cell, Function(appearance) appearance.ForeColor, SystemColors.HighlightText, SystemColors.ControlText), rect,
                              If(cell.Appearance.TextHAlign = HAlign.Default, bound.Column.CellAppearance.TextHAlign, cell.Appearance.TextHAlign))
                 Next
             End If
@@ -415,10 +416,14 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim e As New CancelablePrintPreviewEventArgs(New LogicalPageLayoutInfo, layout)
             RaiseEvent InitializePrintPreview(Me, e)
             If e.Cancel Then Return
+            ' The preview leaves its own print controller on the document; the old one is put
+            ' back so a later Print reaches the printer.
+            Dim controller As Printing.PrintController = document.PrintController
             Using dialog As New PrintPreviewDialog
                 dialog.Document = document
                 PrintPages(e.DefaultLogicalPageLayoutInfo, document, Sub() dialog.ShowDialog(FindForm()))
             End Using
+            document.PrintController = controller
         End Sub
 
         Public Sub Print(ByVal layout As UltraGridLayout, ByVal document As Printing.PrintDocument)
@@ -457,7 +462,13 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Function DrawPage(ByVal pageLayout As LogicalPageLayoutInfo, ByVal e As Printing.PrintPageEventArgs, ByVal pageNumber As Integer) As Boolean
             Dim g As Graphics = e.Graphics
             Dim bounds As Rectangle = e.MarginBounds
-            Using headerFont As Font = PageFont(pageLayout.PageHeaderAppearance), footerFont As Font = PageFont(pageLayout.PageFooterAppearance)
+            ' The grid's pixels become hundredths of an inch, its font shrinks by the same 96/100.
+            ' Mono misplaces text when the page unit scales (Display), so the page is drawn in
+            ' points with the 1/100 inch layout as a transform, and fonts grow to keep their size.
+            g.PageUnit = GraphicsUnit.Point
+            g.ScaleTransform(PointsPerUnit, PointsPerUnit)
+            Using headerFont As Font = PageFont(pageLayout.PageHeaderAppearance), footerFont As Font = PageFont(pageLayout.PageFooterAppearance),
+                  gridFont As New Font(Font.FontFamily, Font.SizeInPoints * 0.96F / PointsPerUnit, Font.Style)
                 Dim headerHeight As Integer = CInt(Math.Ceiling(g.MeasureString(pageLayout.PageHeader, headerFont).Height))
                 Dim footerHeight As Integer = CInt(Math.Ceiling(g.MeasureString(pageLayout.PageFooter, footerFont).Height))
                 DrawText(g, pageLayout.PageHeader, headerFont, Color.Black, New Rectangle(bounds.Left, bounds.Top, bounds.Width, headerHeight), pageLayout.PageHeaderAppearance.TextHAlign)
@@ -477,9 +488,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim state As Drawing2D.GraphicsState = g.Save()
                 g.SetClip(New Rectangle(bounds.Left, bounds.Top + headerHeight, Math.Min(bounds.Width, edges(columnPage + 1) - edges(columnPage)), gridHeight))
                 g.TranslateTransform(bounds.Left - edges(columnPage), bounds.Top + headerHeight)
-                DrawLine(g, m_Lines(0), 0)
+                DrawLine(g, gridFont, m_Lines(0), 0)
                 For index As Integer = firstLine To Math.Min(firstLine + linesPerPage, m_Lines.Count) - 1
-                    DrawLine(g, m_Lines(index), (index - firstLine + 1) * RowHeight)
+                    DrawLine(g, gridFont, m_Lines(index), (index - firstLine + 1) * RowHeight)
                 Next
                 g.Restore(state)
                 Return pageNumber < rowPages * (edges.Count - 1)
@@ -487,7 +498,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Private Function PageFont(ByVal appearance As Appearance) As Font
-            Return New Font(Font.FontFamily, If(appearance.FontData.SizeInPoints > 0, appearance.FontData.SizeInPoints, Font.SizeInPoints),
+            Return New Font(Font.FontFamily, If(appearance.FontData.SizeInPoints > 0, appearance.FontData.SizeInPoints, Font.SizeInPoints) / PointsPerUnit,
                             If(appearance.FontData.Bold = DefaultableBoolean.True, FontStyle.Bold, FontStyle.Regular))
         End Function
 #End Region
