@@ -1,4 +1,4 @@
-' Stand-in for the grid control library's Infragistics.Win namespace (no registry serves the
+' Stand-in for the grid control library's base namespace (no registry serves the
 ' library): the appearance, the element lookup under a point and the enums that Form1 and its
 ' designer file use. It is not the library.
 Namespace Infragistics.Win

@@ -1,0 +1,34 @@
+''' <summary>
+''' J3: Excel Export... writes the visible rows and columns to a real .xls.
+''' </summary>
+Public Class ExportTests
+
+    <Fact>
+    Public Sub WritesVisibleRowsAndColumnsInDisplayOrder()
+        Dim fileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "statement-export.xls")
+        IO.File.Delete(fileName)
+        OnUiThread(Sub()
+                       Using form As Form1 = ShowForm1()
+                           Row(form.ugridFinancialStatements.Rows(0).ChildBands(0).Rows, "Sales").Expanded = True
+                           WithDialogs(AddressOf form.btnExcelExport.PerformClick, Click("Cancel"))
+                           Assert.False(IO.File.Exists(fileName))
+                           WithDialogs(AddressOf form.btnExcelExport.PerformClick, SaveAs(fileName))
+                       End Using
+                   End Sub)
+
+        Using stream As New IO.FileStream(fileName, IO.FileMode.Open)
+            Dim sheet As NPOI.SS.UserModel.ISheet = New NPOI.HSSF.UserModel.HSSFWorkbook(stream).GetSheet("IncomeStatement")
+            Assert.Equal("Income Statement", sheet.GetRow(1).GetCell(2).StringCellValue)
+            Assert.True(Date.TryParse(sheet.GetRow(2).GetCell(2).StringCellValue, Nothing))
+            Dim first As NPOI.SS.UserModel.IRow = sheet.GetRow(4)
+            Assert.Equal("Revenue", first.GetCell(0).StringCellValue)
+            Assert.Equal(71700.0, first.GetCell(1).NumericCellValue)
+            ' Description and the twelve figures; AccountNumber and the other hidden columns are left out.
+            Assert.Equal(13, first.LastCellNum)
+            Dim descriptions As List(Of String) = Enumerable.Range(4, sheet.LastRowNum - 3).Select(Function(index) sheet.GetRow(index).GetCell(0).StringCellValue).ToList()
+            Assert.Equal({"Revenue", "Sales", "Product Sales (4000)", "Service Sales (4100)", "Interest Income (4900)",
+                          "Expenses", "Operating Expenses", "Interest Expense (7000)"}, descriptions)
+        End Using
+    End Sub
+
+End Class
