@@ -401,17 +401,16 @@ Namespace Infragistics.Win.UltraWinGrid
     End Interface
 
     Public Class SummarySettings
-        Friend Sub New(ByVal v_Key As String, ByVal v_Calculator As ICustomSummaryCalculator, ByVal v_SourceColumn As UltraGridColumn, ByVal v_PositionColumn As UltraGridColumn)
-            Key = v_Key
+        Friend ReadOnly CustomSummaryCalculator As ICustomSummaryCalculator
+        Friend ReadOnly SummaryPositionColumn As UltraGridColumn
+
+        Friend Sub New(ByVal v_Calculator As ICustomSummaryCalculator, ByVal v_SourceColumn As UltraGridColumn, ByVal v_PositionColumn As UltraGridColumn)
             CustomSummaryCalculator = v_Calculator
             SourceColumn = v_SourceColumn
             SummaryPositionColumn = v_PositionColumn
         End Sub
 
-        Public ReadOnly Property Key As String
-        Public ReadOnly Property CustomSummaryCalculator As ICustomSummaryCalculator
         Public ReadOnly Property SourceColumn As UltraGridColumn
-        Public ReadOnly Property SummaryPositionColumn As UltraGridColumn
         Public Property DisplayFormat As String = "{0}"
         Public Property Appearance As New Appearance
     End Class
@@ -420,7 +419,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Inherits Collection(Of SummarySettings)
 
         Public Overloads Function Add(ByVal key As String, ByVal summaryType As SummaryType, ByVal customSummaryCalculator As ICustomSummaryCalculator, ByVal sourceColumn As UltraGridColumn, ByVal summaryPosition As SummaryPosition, ByVal summaryPositionColumn As UltraGridColumn) As SummarySettings
-            Dim summary As New SummarySettings(key, customSummaryCalculator, sourceColumn, summaryPositionColumn)
+            Dim summary As New SummarySettings(customSummaryCalculator, sourceColumn, summaryPositionColumn)
             Add(summary)
             Return summary
         End Function
