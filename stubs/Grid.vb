@@ -419,7 +419,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' The preview leaves its own print controller on the document; the old one is put
             ' back so a later Print reaches the printer.
             Dim controller As Printing.PrintController = document.PrintController
-            Using dialog As New PrintPreviewDialog With {.WindowState = FormWindowState.Maximized}
+            Using dialog As New PrintPreviewDialog
                 dialog.Document = document
                 PrintPages(e.DefaultLogicalPageLayoutInfo, document, Sub() dialog.ShowDialog(FindForm()))
             End Using
