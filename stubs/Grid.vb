@@ -110,11 +110,12 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim band As UltraGridBand = m_DisplayLayout.AddBand(value.GetType().Name, ItemType(value.GetType()), Nothing, 0)
                 m_Rows = New RowsCollection(band, Nothing, DirectCast(value, IEnumerable))
                 RaiseEvent InitializeLayout(Me, New InitializeLayoutEventArgs(m_DisplayLayout))
-                For Each row As UltraGridRow In AllRows()
+                Dim rows As List(Of UltraGridRow) = AllRows()
+                For Each row As UltraGridRow In rows
                     RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(row))
                 Next
                 m_Binding = False
-                AutoSizeColumns()
+                AutoSizeColumns(rows)
                 RefreshLayout()
             End Set
         End Property
@@ -151,7 +152,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Gives each shown column of Width 0 the width of its longest text, header or cell, the
         ''' same in every band; a first column also gets the indentation it gives up.
         ''' </summary>
-        Private Sub AutoSizeColumns()
+        Private Sub AutoSizeColumns(ByVal rows As List(Of UltraGridRow))
             Dim widths As New Dictionary(Of String, Integer)
             Dim fit As Action(Of String, String, Integer) =
                 Sub(key, text, extra)
@@ -161,7 +162,7 @@ Namespace Infragistics.Win.UltraWinGrid
             For Each column As UltraGridColumn In m_DisplayLayout.Bands(0).Columns
                 fit(column.Key, column.Header.Caption, 0)
             Next
-            For Each row As UltraGridRow In AllRows()
+            For Each row As UltraGridRow In rows
                 Dim first As UltraGridColumn = row.Band.VisibleColumns().FirstOrDefault()
                 For Each cell As UltraGridCell In row.Cells
                     fit(cell.Column.Key, cell.Text, If(cell.Column Is first, row.Band.Depth * Indent, 0))
