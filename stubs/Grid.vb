@@ -474,6 +474,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim footerHeight As Integer = CInt(Math.Ceiling(g.MeasureString(pageLayout.PageFooter, footerFont).Height))
                 DrawText(g, pageLayout.PageHeader, headerFont, Color.Black, New Rectangle(bounds.Left, bounds.Top, bounds.Width, headerHeight), pageLayout.PageHeaderAppearance.TextHAlign)
                 DrawText(g, pageLayout.PageFooter.Replace("<#>", pageNumber.ToString()), footerFont, Color.Black, New Rectangle(bounds.Left, bounds.Bottom - footerHeight, bounds.Width, footerHeight), pageLayout.PageFooterAppearance.TextHAlign)
+                ' A grid that was never bound has no header line and prints no grid.
+                If m_Lines.Count = 0 Then Return False
 
                 Dim edges As New List(Of Integer) From {0}
                 For Each bound In ColumnBounds(m_Lines(0).Band)

@@ -46,9 +46,7 @@ Namespace Infragistics.Win
 
     Public Enum VAlign
         [Default]
-        Top
         Middle
-        Bottom
     End Enum
 
     Public Enum ImageBackgroundStyle

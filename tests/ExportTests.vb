@@ -10,6 +10,8 @@ Public Class ExportTests
         OnUiThread(Sub()
                        Using form As Form1 = ShowForm1()
                            Row(form.ugridFinancialStatements.Rows(0).ChildBands(0).Rows, "Sales").Expanded = True
+                           Dim columns As ColumnsCollection = form.ugridFinancialStatements.DisplayLayout.Bands(0).Columns
+                           columns("YearActual").Header.VisiblePosition = columns("MonthActual").Header.VisiblePosition
                            WithDialogs(AddressOf form.btnExcelExport.PerformClick, Click("Cancel"))
                            Assert.False(IO.File.Exists(fileName))
                            WithDialogs(AddressOf form.btnExcelExport.PerformClick, SaveAs(fileName))
@@ -22,7 +24,9 @@ Public Class ExportTests
             Assert.True(Date.TryParse(sheet.GetRow(2).GetCell(2).StringCellValue, Nothing))
             Dim first As NPOI.SS.UserModel.IRow = sheet.GetRow(4)
             Assert.Equal("Revenue", first.GetCell(0).StringCellValue)
-            Assert.Equal(71700.0, first.GetCell(1).NumericCellValue)
+            ' Year Actual, moved before Month Actual, comes first.
+            Assert.Equal(757500.0, first.GetCell(1).NumericCellValue)
+            Assert.Equal(71700.0, first.GetCell(2).NumericCellValue)
             ' Description and the twelve figures; AccountNumber and the other hidden columns are left out.
             Assert.Equal(13, first.LastCellNum)
             Dim descriptions As List(Of String) = Enumerable.Range(4, sheet.LastRowNum - 3).Select(Function(index) sheet.GetRow(index).GetCell(0).StringCellValue).ToList()

@@ -49,9 +49,11 @@ Public Class GridJobTests
     <Fact>
     Public Sub ChooserListsHiddenColumnsAndShowsTheOneChosen()
         WithGrid(Sub(form, grid)
-                     Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
-                     band.Columns("YearLastYear").Hidden = True
-                     band.Columns("AnnualBudget").Hidden = True
+                     Dim bands As List(Of UltraGridBand) = grid.DisplayLayout.Bands.ToList()
+                     For Each band As UltraGridBand In bands
+                         band.Columns("YearLastYear").Hidden = True
+                         band.Columns("AnnualBudget").Hidden = True
+                     Next
                      ClickAt(grid, New Point(4, 4))
                      Dim chooser As ColumnChooserDialog = Application.OpenForms.OfType(Of ColumnChooserDialog)().Single()
                      Dim list As ListBox = chooser.ColumnChooserControl.lstColumns
@@ -59,7 +61,7 @@ Public Class GridJobTests
 
                      list.SelectedIndex = 1
                      GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {EventArgs.Empty})
-                     Assert.False(band.Columns("YearLastYear").Hidden)
+                     Assert.All(bands, Sub(band) Assert.False(band.Columns("YearLastYear").Hidden))
                      Assert.Equal({"Annual Budget"}, list.Items.Cast(Of String)())
                  End Sub)
     End Sub

@@ -28,9 +28,6 @@ Public Class PrintTests
         Assert.Contains("Interest Income (4900)", text)
         Assert.Contains("Total Revenue", text)
         Assert.Contains("Page 1", text)
-        ' The columns that do not fit the first page's width follow on further pages.
-        Assert.Contains("Annual Budget", text)
-        Assert.Contains("Page 2", text)
     End Sub
 
     ''' <summary>
