@@ -435,6 +435,7 @@ Public Class Form1
             End If
 
         Catch ex As Exception
+            Throw
 
         Finally
             ' Close and Dispose run even when loading fails, so the wait form does not stay open.
@@ -1300,9 +1301,8 @@ Public Class Form1
 
     ''' <summary>
     ''' This depth-first walk appends rows in display order. A row is added when it is top-level or
-    ''' its immediate parent is expanded; child bands of collapsed rows are still walked, and only
-    ''' the immediate parent's state is checked. Rows whose ChildBands is Nothing are counted but
-    ''' never added. Both counts accumulate through ByRef.
+    ''' every row above it is expanded; child bands of collapsed rows are still walked. Rows whose
+    ''' ChildBands is Nothing are counted but never added. Both counts accumulate through ByRef.
     ''' </summary>
     Private Sub getFlatVisibleRowsCollection(ByVal rows As RowsCollection, ByRef rowsCount As Integer, ByRef groupByRowsCount As Integer)
         Dim row As UltraGridRow = Nothing
@@ -1317,8 +1317,12 @@ Public Class Form1
                 rowsCount += 1
             End If
             If Not Nothing Is row.ChildBands Then
+                Dim ancestor As UltraGridRow = row.ParentRow
+                While Not ancestor Is Nothing AndAlso ancestor.Expanded
+                    ancestor = ancestor.ParentRow
+                End While
                 If Not row.ParentRow Is Nothing Then
-                    If row.ParentRow.Expanded Then
+                    If ancestor Is Nothing Then
                         m_FlatVisibleRowsCollection.Add(row)
                     End If
                 Else

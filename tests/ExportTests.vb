@@ -6,7 +6,9 @@ Public Class ExportTests
     <Fact>
     Public Sub WritesVisibleRowsAndColumnsInDisplayOrder()
         Dim fileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "statement-export.xls")
+        Dim collapsedFileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "statement-export-collapsed.xls")
         IO.File.Delete(fileName)
+        IO.File.Delete(collapsedFileName)
         OnUiThread(Sub()
                        Using form As Form1 = ShowForm1()
                            Row(form.ugridFinancialStatements.Rows(0).ChildBands(0).Rows, "Sales").Expanded = True
@@ -15,6 +17,9 @@ Public Class ExportTests
                            WithDialogs(AddressOf form.btnExcelExport.PerformClick, Click("Cancel"))
                            Assert.False(IO.File.Exists(fileName))
                            WithDialogs(AddressOf form.btnExcelExport.PerformClick, SaveAs(fileName))
+                           ' Sales stays expanded under the collapsed Revenue, whose rows are all hidden.
+                           form.ugridFinancialStatements.Rows(0).Expanded = False
+                           WithDialogs(AddressOf form.btnExcelExport.PerformClick, SaveAs(collapsedFileName))
                        End Using
                    End Sub)
 
@@ -29,10 +34,17 @@ Public Class ExportTests
             Assert.Equal(71700.0, first.GetCell(2).NumericCellValue)
             ' Description and the twelve figures; AccountNumber and the other hidden columns are left out.
             Assert.Equal(13, first.LastCellNum)
-            Dim descriptions As List(Of String) = Enumerable.Range(4, sheet.LastRowNum - 3).Select(Function(index) sheet.GetRow(index).GetCell(0).StringCellValue).ToList()
             Assert.Equal({"Revenue", "Sales", "Product Sales (4000)", "Service Sales (4100)", "Interest Income (4900)",
-                          "Expenses", "Operating Expenses", "Interest Expense (7000)"}, descriptions)
+                          "Expenses", "Operating Expenses", "Interest Expense (7000)"}, Descriptions(sheet))
+        End Using
+        Using stream As New IO.FileStream(collapsedFileName, IO.FileMode.Open)
+            Dim sheet As NPOI.SS.UserModel.ISheet = New NPOI.HSSF.UserModel.HSSFWorkbook(stream).GetSheet("IncomeStatement")
+            Assert.Equal({"Revenue", "Expenses", "Operating Expenses", "Interest Expense (7000)"}, Descriptions(sheet))
         End Using
     End Sub
+
+    Private Function Descriptions(ByVal sheet As NPOI.SS.UserModel.ISheet) As List(Of String)
+        Return Enumerable.Range(4, sheet.LastRowNum - 3).Select(Function(index) sheet.GetRow(index).GetCell(0).StringCellValue).ToList()
+    End Function
 
 End Class

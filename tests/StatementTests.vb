@@ -40,7 +40,7 @@ Public Class StatementTests
     End Sub
 
     ''' <summary>
-    ''' A first table with no rows says "No Data"; a missing file ends the load quietly. Both leave
+    ''' A first table with no rows says "No Data"; a missing file shows the read error. Both leave
     ''' the grid empty.
     ''' </summary>
     <Fact>
@@ -64,7 +64,7 @@ Public Class StatementTests
                        form.Dispose()
 
                        messages = WithDialogs(Sub() form = ShowForm1(noFile), Click("OK"))
-                       Assert.Empty(messages)
+                       Assert.Contains("Xresults.xml", MessageText(messages.Single()))
                        Assert.Empty(form.ugridFinancialStatements.Rows.All)
                        form.Dispose()
                    End Sub)
