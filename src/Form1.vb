@@ -466,13 +466,13 @@ Public Class Form1
                         End If
                     Next
                     For i As Integer = maxLevel To 1 Step -1
-                        Dim Parennts As New List(Of Integer)
+                        Dim parents As New List(Of Integer)
                         ' The quoted number relies on DataTable.Select converting the string to
                         ' the Level column's type.
                         For Each dr As DataRow In dt.Select("[Level] = '" & i.ToString & "'")
-                            If Not Parennts.Contains(dr("Parent")) Then Parennts.Add(dr("Parent"))
+                            If Not parents.Contains(dr("Parent")) Then parents.Add(dr("Parent"))
                         Next
-                        For Each Parent As Integer In Parennts
+                        For Each Parent As Integer In parents
                             Dim currentBalanceSum As Decimal = 0.0
                             Dim lyCurrentBalanceSum As Decimal = 0.0
                             For Each dr As DataRow In dt.Select("[Parent] = '" & Parent & "'")
@@ -1406,7 +1406,7 @@ Public Class Form1
     ''' Page setup edits c_pdSetup, which both the preview and the print use, so margins and
     ''' orientation carry over. Cancelling the dialog skips both.
     ''' </summary>
-    Private Sub StartPrintingGirdLayout()
+    Private Sub StartPrintingGridLayout()
 
 
         PageSetupDialog1.Document = c_pdSetup
@@ -1467,7 +1467,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
-        StartPrintingGirdLayout()
+        StartPrintingGridLayout()
     End Sub
 
     Private Sub btnExcelExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExcelExport.Click
@@ -1526,21 +1526,21 @@ Public Class Form1
                     ' "0".
                     If summarySettings.SourceColumn.Key = "MonthVariancePercent" Then
 
-                        Dim totalGL, totalTheAccountPlan As Decimal
-                        totalGL = 0.0
-                        totalTheAccountPlan = 0.0
+                        Dim totalVariance, totalBudget As Decimal
+                        totalVariance = 0.0
+                        totalBudget = 0.0
 
                         For Each ugridRow As UltraGridRow In rows.All
-                            totalGL += ugridRow.Cells("MonthVarianceDollar").Value
-                            totalTheAccountPlan += ugridRow.Cells("MonthBudget").Value
+                            totalVariance += ugridRow.Cells("MonthVarianceDollar").Value
+                            totalBudget += ugridRow.Cells("MonthBudget").Value
                         Next
 
 
                         Dim strResult As String = ""
-                        If totalTheAccountPlan <> 0 Then
+                        If totalBudget <> 0 Then
                             ' Math.Round on a Decimal rounds halves to the even neighbour: 12.5
                             ' becomes 12 and 13.5 becomes 14.
-                            strResult = CStr(Math.Round((totalGL / totalTheAccountPlan) * 100))
+                            strResult = CStr(Math.Round((totalVariance / totalBudget) * 100))
                         Else
                             strResult = CStr(0)
                         End If
@@ -1567,19 +1567,19 @@ Public Class Form1
                         Return strResult
                     ElseIf summarySettings.SourceColumn.Key = "YearVariancePercent" Then
 
-                        Dim totalGL, totalTheAccountPlan As Decimal
-                        totalGL = 0.0
-                        totalTheAccountPlan = 0.0
+                        Dim totalVariance, totalBudget As Decimal
+                        totalVariance = 0.0
+                        totalBudget = 0.0
 
                         For Each ugridRow As UltraGridRow In rows.All
-                            totalGL += ugridRow.Cells("YearVarianceDollar").Value
-                            totalTheAccountPlan += ugridRow.Cells("YearBudget").Value
+                            totalVariance += ugridRow.Cells("YearVarianceDollar").Value
+                            totalBudget += ugridRow.Cells("YearBudget").Value
                         Next
 
 
                         Dim strResult As String = ""
-                        If totalTheAccountPlan <> 0 Then
-                            strResult = CStr(Math.Round((totalGL / totalTheAccountPlan) * 100))
+                        If totalBudget <> 0 Then
+                            strResult = CStr(Math.Round((totalVariance / totalBudget) * 100))
                         Else
                             strResult = CStr(0)
                         End If
