@@ -722,7 +722,6 @@ Public Class Form1
         Dim ugridBand As UltraGridBand
         For Each ugridBand In v_Layout.Bands
 
-            Dim strDummy As String = ""
             Try
 
 
@@ -881,7 +880,6 @@ Public Class Form1
 
 
             Catch ex As Exception
-                strDummy = ""
             End Try
 
         Next
@@ -967,7 +965,6 @@ Public Class Form1
     End Sub
     Private Sub ugridFinancialStatements_BeforeRowActivate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.RowEventArgs) Handles ugridFinancialStatements.BeforeRowActivate
 
-        Dim strDummy As String = ""
         Try
             ' Clearing first keeps only one row highlighted at a time.
             ugridFinancialStatements.Selected.Rows.Clear()
@@ -992,7 +989,6 @@ Public Class Form1
                 Next
             End If
         Catch ex As Exception
-            strDummy = ""
         End Try
 
 
@@ -1003,7 +999,6 @@ Public Class Form1
     ''' restores the default colours.
     ''' </summary>
     Private Sub ugridFinancialStatements_BeforeRowExpanded(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CancelableRowEventArgs) Handles ugridFinancialStatements.BeforeRowExpanded
-        Dim strDummy As String = ""
         Try
             If e.Row.Cells("AccountNumber").Value = "///" Then
                 Dim summaryRow As UltraGridSummaryRow
@@ -1031,7 +1026,6 @@ Public Class Form1
 
             End If
         Catch ex As Exception
-            strDummy = ""
         End Try
 
     End Sub
@@ -1041,7 +1035,6 @@ Public Class Form1
     ''' which tests for a White foreground.
     ''' </summary>
     Private Sub ugridFinancialStatements_BeforeRowCollapsed(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CancelableRowEventArgs) Handles ugridFinancialStatements.BeforeRowCollapsed
-        Dim strDummy As String = ""
         Try
             If e.Row.Cells("AccountNumber").Value = "///" Then
                 For Each cell As Infragistics.Win.UltraWinGrid.UltraGridCell In e.Row.Cells.All
@@ -1060,7 +1053,6 @@ Public Class Form1
 
             End If
         Catch ex As Exception
-            strDummy = ""
         End Try
     End Sub
 
@@ -1285,7 +1277,6 @@ Public Class Form1
                 For Each str As String In displayedColumns
                     ' A column key containing "__" would split into extra parts and give the wrong
                     ' key at index 1.
-                    Dim numStr As Integer = CInt(str.Split(New String() {"__"}, StringSplitOptions.RemoveEmptyEntries)(0))
                     Dim colStr As String = str.Split(New String() {"__"}, StringSplitOptions.RemoveEmptyEntries)(1)
 
                     ws.Rows(dataRow).Cells(excelCol).Value = row.Cells(colStr).Value
@@ -1311,7 +1302,6 @@ Public Class Form1
         While rowsEnumerator.MoveNext()
             row = rowsEnumerator.Current
             If TypeOf row Is UltraGridGroupByRow Then
-                Dim groupByRow As UltraGridGroupByRow = DirectCast(row, UltraGridGroupByRow)
                 groupByRowsCount += 1
             Else
                 rowsCount += 1
@@ -1377,7 +1367,6 @@ Public Class Form1
 
     Private Sub UltraGridExcelExporter1_InitializeSummary(ByVal sender As System.Object, ByVal e As Infragistics.Win.UltraWinGrid.ExcelExport.InitializeSummaryEventArgs) Handles UltraGridExcelExporter1.InitializeSummary
 
-        Dim summary As Infragistics.Win.UltraWinGrid.SummarySettings = e.Summary
 
     End Sub
 
@@ -1387,7 +1376,6 @@ Public Class Form1
     ''' </summary>
     Private Sub UltraGrid1_InitializeRow(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeRowEventArgs) Handles ugridFinancialStatements.InitializeRow
         Dim accountNumberValue As String = ""
-        Dim strDummy As String = ""
         Try
             accountNumberValue = e.Row.GetCellValue("AccountNumber")
 
@@ -1397,7 +1385,6 @@ Public Class Form1
                 e.Row.Appearance.BackColor = Color.LightGray
             End If
         Catch ex As Exception
-            strDummy = ""
         End Try
 
     End Sub
@@ -1492,17 +1479,14 @@ Public Class Form1
         End Sub
 
         Private Sub BeginCustomSummary(ByVal summarySettings As Infragistics.Win.UltraWinGrid.SummarySettings, ByVal rows As Infragistics.Win.UltraWinGrid.RowsCollection) Implements Infragistics.Win.UltraWinGrid.ICustomSummaryCalculator.BeginCustomSummary
-            Dim strDummy As String = ""
             Try
                 totals = 0.0
                 returnValue = ""
             Catch ex As Exception
-                strDummy = ""
             End Try
         End Sub
 
         Private Sub AggregateCustomSummary(ByVal summarySettings As Infragistics.Win.UltraWinGrid.SummarySettings, ByVal row As Infragistics.Win.UltraWinGrid.UltraGridRow) Implements Infragistics.Win.UltraWinGrid.ICustomSummaryCalculator.AggregateCustomSummary
-            Dim strDummy As String = ""
             Try
                 If m_DoMath Then
                     ' The cell value is added late-bound. A value that cannot convert to Decimal
@@ -1510,12 +1494,10 @@ Public Class Form1
                     totals += row.Cells(summarySettings.SourceColumn.Key).Value
                 End If
             Catch ex As Exception
-                strDummy = ""
             End Try
         End Sub
 
         Private Function EndCustomSummary(ByVal summarySettings As Infragistics.Win.UltraWinGrid.SummarySettings, ByVal rows As Infragistics.Win.UltraWinGrid.RowsCollection) As Object Implements Infragistics.Win.UltraWinGrid.ICustomSummaryCalculator.EndCustomSummary
-            Dim strDummy As String = ""
             Try
                 If m_DoMath Then
 
@@ -1626,7 +1608,6 @@ Public Class Form1
                 Return "Total " & rows(0).ParentRow.Cells("Description").Value
 
             Catch ex As Exception
-                strDummy = ""
             End Try
             Return ""
         End Function

@@ -51,8 +51,6 @@ Namespace Infragistics.Win.UltraWinGrid.ExcelExport
 
     Public Class InitializeSummaryEventArgs
         Inherits EventArgs
-
-        Public ReadOnly Property Summary As SummarySettings
     End Class
 
 End Namespace
