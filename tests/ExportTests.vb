@@ -1,5 +1,5 @@
 ''' <summary>
-''' J3: Excel Export... writes the visible rows and columns to a real .xls.
+''' Excel Export... writes the visible rows and columns to a real .xls.
 ''' </summary>
 Public Class ExportTests
 

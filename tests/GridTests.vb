@@ -1,7 +1,7 @@
 ''' <summary>
-''' J4 to J8: what the mouse does in Form1's grid, and what Form1's handlers make of it.
+''' What the mouse does in Form1's grid, and what Form1's handlers make of it.
 ''' </summary>
-Public Class GridJobTests
+Public Class GridTests
 
     Private Shared Sub WithGrid(ByVal body As Action(Of Form1, UltraGrid))
         OnUiThread(Sub()

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J2: Print... goes through Page Setup and a preview to the default printer (the PDF printer
+''' Print... goes through Page Setup and a preview to the default printer (the PDF printer
 ''' that .ci/run sets up, which writes to $HOME/PDF).
 ''' </summary>
 Public Class PrintTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J1: Form1 loads Xresults.xml into the grid with its formats, colours and footers.
+''' Form1 loads Xresults.xml into the grid with its formats, colours and footers.
 ''' </summary>
 Public Class StatementTests
 
